@@ -28,6 +28,7 @@ Public Class Form1
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If Button1.Text = "Start" Then
             Button1.Text = "Stop"
+            readerip = TextBox2.Text
             Timer1.Enabled = True
             StartRead()
             ' StartRead swallows its own exceptions, so success is judged only by IsConnected.
@@ -77,12 +78,14 @@ Public Class Form1
             settings.Keepalives.EnableLinkMonitorMode = True
             settings.Keepalives.LinkDownThreshold = 5
 
+            RemoveHandler reader.ConnectionLost, AddressOf ConnectionLost
             AddHandler reader.ConnectionLost, AddressOf ConnectionLost
             reader.ApplySettings(settings)
 
 
             'Tell the reader to call the method "OnTagsReported" 
             'whenever a report is available
+            RemoveHandler reader.TagsReported, AddressOf OnTagsReported
             AddHandler reader.TagsReported, AddressOf OnTagsReported
 
             'Start
@@ -246,6 +249,7 @@ Public Class Form1
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         reader.Connect(TextBox2.Text)
         reader.ResumeEventsAndReports()
+        RemoveHandler reader.TagsReported, AddressOf OnTagsReported
         AddHandler reader.TagsReported, AddressOf OnTagsReported
         reader.QueryTags()
         reader.Disconnect()
