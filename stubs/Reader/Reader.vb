@@ -64,11 +64,14 @@ Public Class Reader
             Dim line = input.ReadLine()
             Do Until line Is Nothing
                 SyncLock gate
+                    If client IsNot link Then Exit Do ' a newer client replaced this one
+                    Dim reply As String
                     Try
-                        output.WriteLine(Answer(line))
+                        reply = Answer(line)
                     Catch ex As Exception When Not TypeOf ex Is IOException
-                        output.WriteLine("ERR " & ex.Message)
+                        reply = "ERR " & ex.Message
                     End Try
+                    output.WriteLine(reply)
                 End SyncLock
                 line = input.ReadLine()
             Loop
