@@ -209,50 +209,56 @@ Public Class Form1
     End Sub
     Private Sub SetAutoMode()
         reader.Connect(TextBox2.Text)
-        Dim settings As Settings = reader.QueryDefaultSettings
-        settings.Report.Mode = ReportMode.Individual
-        settings.Report.IncludeAntennaPortNumber = True
-        settings.Report.IncludeFirstSeenTime = True
-        settings.ReaderMode = ReaderMode.AutoSetDenseReader
-        settings.SearchMode = SearchMode.DualTarget
-        settings.Session = 2
-        settings.Antennas.EnableAll()
-        settings.Antennas.GetAntenna(1).MaxRxSensitivity = True
-        ' The text is converted implicitly to a number, so a non-numeric value throws here after
-        ' the reader is already connected.
-        settings.Antennas.GetAntenna(1).TxPowerInDbm = AntPower.Text
-        settings.Antennas.GetAntenna(2).MaxRxSensitivity = True
-        settings.Antennas.GetAntenna(2).TxPowerInDbm = AntPower.Text
-        ' Index 0 is the first ReaderType item, "R420". Any other choice sets power on ports 1 and
-        ' 2 only.
-        If ReaderType.SelectedIndex = 0 Then
-            settings.Antennas.GetAntenna(3).MaxRxSensitivity = True
-            settings.Antennas.GetAntenna(3).TxPowerInDbm = AntPower.Text
+        Try
+            Dim settings As Settings = reader.QueryDefaultSettings
+            settings.Report.Mode = ReportMode.Individual
+            settings.Report.IncludeAntennaPortNumber = True
+            settings.Report.IncludeFirstSeenTime = True
+            settings.ReaderMode = ReaderMode.AutoSetDenseReader
+            settings.SearchMode = SearchMode.DualTarget
+            settings.Session = 2
+            settings.Antennas.EnableAll()
+            settings.Antennas.GetAntenna(1).MaxRxSensitivity = True
+            ' The text is converted implicitly to a number, so a non-numeric value throws here after
+            ' the reader is already connected.
+            settings.Antennas.GetAntenna(1).TxPowerInDbm = AntPower.Text
+            settings.Antennas.GetAntenna(2).MaxRxSensitivity = True
+            settings.Antennas.GetAntenna(2).TxPowerInDbm = AntPower.Text
+            ' Index 0 is the first ReaderType item, "R420". Any other choice sets power on ports 1 and
+            ' 2 only.
+            If ReaderType.SelectedIndex = 0 Then
+                settings.Antennas.GetAntenna(3).MaxRxSensitivity = True
+                settings.Antennas.GetAntenna(3).TxPowerInDbm = AntPower.Text
 
-            settings.Antennas.GetAntenna(4).MaxRxSensitivity = True
-            settings.Antennas.GetAntenna(4).TxPowerInDbm = AntPower.Text
-        End If
+                settings.Antennas.GetAntenna(4).MaxRxSensitivity = True
+                settings.Antennas.GetAntenna(4).TxPowerInDbm = AntPower.Text
+            End If
 
-        settings.AutoStart.Mode = AutoStartMode.Immediate
-        ' The reader keeps tag reports buffered while no client is connected. The Query button
-        ' later collects them with ResumeEventsAndReports.
-        settings.HoldReportsOnDisconnect = True
-        settings.Gpos.GetGpo(1).Mode = GpoMode.Normal
-        reader.ApplySettings(settings)
-        ' SaveSettings persists what ApplySettings just set, so ApplySettings must come first.
-        ' With AutoStart Immediate, the reader then starts reading on its own.
-        reader.SaveSettings()
-        reader.Disconnect()
+            settings.AutoStart.Mode = AutoStartMode.Immediate
+            ' The reader keeps tag reports buffered while no client is connected. The Query button
+            ' later collects them with ResumeEventsAndReports.
+            settings.HoldReportsOnDisconnect = True
+            settings.Gpos.GetGpo(1).Mode = GpoMode.Normal
+            reader.ApplySettings(settings)
+            ' SaveSettings persists what ApplySettings just set, so ApplySettings must come first.
+            ' With AutoStart Immediate, the reader then starts reading on its own.
+            reader.SaveSettings()
+        Finally
+            reader.Disconnect()
+        End Try
         MessageBox.Show("Set Automode success!!")
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         reader.Connect(TextBox2.Text)
-        reader.ResumeEventsAndReports()
-        RemoveHandler reader.TagsReported, AddressOf OnTagsReported
-        AddHandler reader.TagsReported, AddressOf OnTagsReported
-        reader.QueryTags()
-        reader.Disconnect()
+        Try
+            reader.ResumeEventsAndReports()
+            RemoveHandler reader.TagsReported, AddressOf OnTagsReported
+            AddHandler reader.TagsReported, AddressOf OnTagsReported
+            reader.QueryTags()
+        Finally
+            reader.Disconnect()
+        End Try
 
     End Sub
 
@@ -289,10 +295,13 @@ Public Class Form1
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         reader.Connect(TextBox2.Text)
-        Dim Test As Status = reader.QueryStatus
-        ' Shows whether the reader is currently running an inventory, for example after
-        ' auto-start.
-        MessageBox.Show(Test.IsSingulating)
-        reader.Disconnect()
+        Try
+            Dim Test As Status = reader.QueryStatus
+            ' Shows whether the reader is currently running an inventory, for example after
+            ' auto-start.
+            MessageBox.Show(Test.IsSingulating)
+        Finally
+            reader.Disconnect()
+        End Try
     End Sub
 End Class

@@ -69,6 +69,11 @@ Public Class Form1Tests
         Assert.DoesNotContain("Connection", printed.ToString())
 
         form.Controls("TextBox2").Text = "127.0.0.1"
+        form.Controls("AntPower").Text = "abc"
+        Assert.Throws(Of TargetInvocationException)(Sub() Click("Button2"))
+        Pump(5, Function() printed.ToString().Contains("Link closed"))
+        Assert.Contains("Link closed", printed.ToString())
+
         CType(form.Controls("ReaderType"), ComboBox).SelectedIndex = 1
         form.Controls("AntPower").Text = "25"
         Assert.Equal("Set Automode success!!", ClickForMessage("Button2"))
