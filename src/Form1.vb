@@ -184,7 +184,7 @@ Public Class Form1
     End Sub
 
     Private Sub StopRead()
-        reader.Stop()
+        If reader.IsConnected Then reader.Stop()
         reader.Disconnect()
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click

@@ -125,6 +125,11 @@ Public Class Form1Tests
         Click("Button1")
         Assert.Equal(Color.Red, Light())
         Assert.False(device.Inventorying)
+
+        device.Close()
+        Click("Button1")
+        Click("Button1")
+        Assert.Equal("Start", form.Controls("Button1").Text)
     End Sub
 
     <Fact>
