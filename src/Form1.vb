@@ -18,7 +18,7 @@ Public Class Form1
             If Not Integer.TryParse(i, intTemp) Then
                 Return False
             End If
-            If intTemp > maxValue Then
+            If intTemp < 0 OrElse intTemp > maxValue Then
                 Return False
             End If
         Next
@@ -95,6 +95,7 @@ Public Class Form1
 
 
         Catch ex As Exception
+            If reader.IsConnected Then reader.Disconnect()
             Panel1.BackColor = Color.Red
         End Try
 
@@ -275,7 +276,8 @@ Public Class Form1
     End Sub
     'Mark the connection as lost
     Private Sub ConnectionLost(ByVal reader As ImpinjReader)
-        Panel1.BackColor = Color.Red
+        ' Raised on the library's thread, so the change is marshalled to the UI thread.
+        Panel1.BeginInvoke(New MethodInvoker(Sub() Panel1.BackColor = Color.Red))
 
     End Sub
 

@@ -17,6 +17,7 @@ Public Class Form1Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         device.Close()
+        Pump(5, Function() Light() = Color.Red) ' the lost link is marked before the form goes
         form.Close()
         File.Delete(tagsFile)
     End Sub
