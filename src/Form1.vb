@@ -113,19 +113,19 @@ Public Class Form1
         ' Loop through each tag in the report 
         ' and add the data to the grid.
         For Each tag As Tag In report
-            AppendToRichEditControl(tag.Epc.ToHexWordString)
+            AppendToGrid(tag.Epc.ToHexWordString)
         Next
 
     End Sub
-    Public Delegate Sub UpdateRichEditCallback(ByVal text As String)
+    Public Delegate Sub UpdateGridCallback(ByVal text As String)
 
-    Private Sub AppendToRichEditControl(ByVal msg As String)
+    Private Sub AppendToGrid(ByVal msg As String)
 
         ' Controls are not thread-safe, so we need to 
         ' use the BeginInvoke method to marshal the call to the proper thread.
         If Me.InvokeRequired Then
 
-            Dim d As New UpdateRichEditCallback(AddressOf OnUpdateRichEdit)
+            Dim d As New UpdateGridCallback(AddressOf OnUpdateGrid)
 
             Dim args(0) As Object
             args(0) = msg
@@ -134,14 +134,14 @@ Public Class Form1
             ' are not blocked by grid redraws.
             grid.BeginInvoke(d, args)
         Else
-            OnUpdateRichEdit(msg)
+            OnUpdateGrid(msg)
         End If
 
 
     End Sub
 
     'Here's the method that actually updates the control. 
-    Private Sub OnUpdateRichEdit(ByVal msg As String)
+    Private Sub OnUpdateGrid(ByVal msg As String)
         Dim EpcIndex As Integer
 
         Dim bfound As Boolean = False
