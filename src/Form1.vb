@@ -127,12 +127,9 @@ Public Class Form1
 
             Dim d As New UpdateGridCallback(AddressOf OnUpdateGrid)
 
-            Dim args(0) As Object
-            args(0) = msg
-
             ' BeginInvoke queues the update for the UI thread and returns at once, so tag reports
             ' are not blocked by grid redraws.
-            grid.BeginInvoke(d, args)
+            grid.BeginInvoke(d, msg)
         Else
             OnUpdateGrid(msg)
         End If
