@@ -295,10 +295,10 @@ Public Class Form1
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         reader.Connect(TextBox2.Text)
         Try
-            Dim Test As Status = reader.QueryStatus
+            Dim readerStatus As Status = reader.QueryStatus
             ' Shows whether the reader is currently running an inventory, for example after
             ' auto-start.
-            MessageBox.Show(Test.IsSingulating)
+            MessageBox.Show(readerStatus.IsSingulating)
         Finally
             reader.Disconnect()
         End Try
